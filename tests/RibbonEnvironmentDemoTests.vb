@@ -44,6 +44,8 @@ Public Class RibbonEnvironmentDemoTests
             Assert.Equal(6, app.CommandManager.CommandCategories("UIRibbonEnvSampleCategory").Definitions.Count)
             Assert.Throws(Of ArgumentException)(Function() app.UserInterfaceManager.Environments("RibbonUIDemoEnvironment"))
             Assert.Empty(app.UserInterfaceManager.Ribbons("Assembly").RibbonTabs)
+            Program.Run(app, "environment AMxAssemblyEnvironment")
+            Assert.Equal(0, app.UserInterfaceManager.ParallelEnvironments.Count)
         Next
     End Sub
 

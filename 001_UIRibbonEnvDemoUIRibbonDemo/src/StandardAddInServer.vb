@@ -441,6 +441,9 @@ Public Class StandardAddInServer
     ' Update the available state of this environment under special situations.
     Private Sub SetEnvironmentAvailability(ByVal Environment As Inventor.Environment, _
                                            ByVal EnvironmentState As Inventor.EnvironmentStateEnum)
+        ' m_myEnvironment is Nothing until the ribbon interface is built, so there is nothing to update.
+        If m_myEnvironment Is Nothing Then Exit Sub
+
         ' If changing to one of the native environments where we want to allow this
         ' environment.
         If Environment.InternalName = "AMxAssemblyEnvironment" And _

@@ -241,6 +241,7 @@ Public Class EnvironmentList
     End Property
 
     Public Sub Add(ByVal Environment As Environment)
+        If Environment Is Nothing Then Throw New ArgumentNullException(NameOf(Environment))
         If Not List.Contains(Environment) Then List.Add(Environment)
     End Sub
 
