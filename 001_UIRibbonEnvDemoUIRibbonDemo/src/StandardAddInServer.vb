@@ -205,7 +205,8 @@ Public Class StandardAddInServer
         System.Runtime.InteropServices.Marshal.FinalReleaseComObject(m_button5Def)
         System.Runtime.InteropServices.Marshal.FinalReleaseComObject(m_button6Def)
         System.Runtime.InteropServices.Marshal.FinalReleaseComObject(m_userInterfaceEvents)
-        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(m_applicatonEvents)
+        ' m_applicatonEvents is set only when the ribbon interface was built during this session.
+        If m_applicatonEvents IsNot Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(m_applicatonEvents)
         ' The application object is released last, after the objects obtained through it.
         System.Runtime.InteropServices.Marshal.FinalReleaseComObject(m_inventorApplication)
 
