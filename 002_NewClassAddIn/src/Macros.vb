@@ -6,8 +6,8 @@ Module Macros
 		' Assigning a document that is not a part to a PartDocument variable raises an error,
 		' which the check below turns into a message.
 		On Error Resume Next
-		Dim oPartCompDef As PartDocument
-		oPartCompDef = ThisApplication.ActiveDocument
+		Dim oPartDoc As PartDocument
+		oPartDoc = ThisApplication.ActiveDocument
 		If Err.Number <> 0 Then
 			MsgBox("A part document must be active.")
 			Exit Sub
@@ -17,23 +17,23 @@ Module Macros
 		On Error GoTo 0
 		
 		Dim oPartFeature As PartFeature
-		Dim oSamplePart As PartFeature = Nothing
+		Dim oSampleFeature As PartFeature = Nothing
 		' Only the first feature named "Sample" is used. The match is exact and case-sensitive.
-		For Each oPartFeature In oPartCompDef.ComponentDefinition.Features
+		For Each oPartFeature In oPartDoc.ComponentDefinition.Features
 			If (oPartFeature.Name = "Sample") Then
-				oSamplePart = oPartFeature
+				oSampleFeature = oPartFeature
 				Exit For
 			End If
 		Next
-		If Not oSamplePart Is Nothing Then
+		If Not oSampleFeature Is Nothing Then
 			' Only features with no health status or an up-to-date one go on.
-			If ((oSamplePart.HealthStatus <> HealthStatusEnum.kNoHealth) And (oSamplePart.HealthStatus <> HealthStatusEnum.kUpToDateHealth)) Then
+			If ((oSampleFeature.HealthStatus <> HealthStatusEnum.kNoHealth) And (oSampleFeature.HealthStatus <> HealthStatusEnum.kUpToDateHealth)) Then
 				MsgBox("Feature is not up to date.")
 				Exit Sub
 			End If
 			
 			Dim bSuppressed As Boolean
-			Dim feaName As String
+			Dim suppressedStr As String
 			Dim lDimCount As Long
 			Dim pt2dMin As Point2d
 			Dim pt2dMax As Point2d
@@ -41,18 +41,18 @@ Module Macros
 			Dim dParam() As Double
 			Dim oFace As Face
 			
-			GetFeatureInfo(oSamplePart, bSuppressed, lDimCount)
+			GetFeatureInfo(oSampleFeature, bSuppressed, lDimCount)
 			
 			If bSuppressed Then
-				feaName = " is "
+				suppressedStr = " is "
 			Else
-				feaName = " is not "
+				suppressedStr = " is not "
 			End If
-			MsgBox("The feature ""Sample""" & feaName & "suppressed and has " & lDimCount & " dimensions.")
+			MsgBox("The feature ""Sample""" & suppressedStr & "suppressed and has " & lDimCount & " dimensions.")
 			
 			' Faces are read only when the feature is not suppressed.
 			If Not bSuppressed Then
-				oFace = oSamplePart.Faces(1)
+				oFace = oSampleFeature.Faces(1)
 				pt2dMin = oFace.Evaluator.ParamRangeRect.MinPoint
 				pt2dMax = oFace.Evaluator.ParamRangeRect.MaxPoint
 				
