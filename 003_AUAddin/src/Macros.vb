@@ -28,10 +28,10 @@ Module Macros
             End If
         Next
         If Not oSampleFeature Is Nothing Then
-            'Check the health status of aSampleFeature to see if it is  
-            'healthy or up to date (value = 11784 or 11778).
-            If Not (oSampleFeature.HealthStatus = 11784) And _
-              Not (oSampleFeature.HealthStatus = 11778) Then
+            'Check the health status of oSampleFeature to see if it is  
+            'healthy or up to date.
+            If Not (oSampleFeature.HealthStatus = HealthStatusEnum.kNoHealth) And _
+              Not (oSampleFeature.HealthStatus = HealthStatusEnum.kUpToDateHealth) Then
                 MsgBox("Feature is not up to date.")
                 Exit Sub
             End If
